@@ -1,0 +1,101 @@
+Imports System
+Imports System.IO
+Imports System.Configuration
+''' <summary>
+''' Funciones Genericas para Escribir el LOG del Sistema de Archivos
+''' </summary>
+Public Class Logger
+    Private sLogFormat As String
+    Private sErrorTime As String
+    Private sPathName As String
+
+    ''' <summary>
+    '''  Metodo Constructor que inicializa el Formato de LOG,
+    '''  requiere el nombre de la Clase donde se usa el Logger
+    ''' </summary>
+    Public Sub New(ByVal strNameClass As String)
+        Try
+            sPathName = ConfigurationManager.AppSettings("logPath") 'VARIABLE DEL WEB.CONFIG
+            ' The timestamp is taken once, so every line written by this instance carries its
+            ' construction time, not the time of the write.
+            sLogFormat = DateTime.Now.ToShortDateString().ToString + " " + DateTime.Now.ToLongTimeString().ToString + " [" + strNameClass + "] "
+            ' this variable determines the naming of the log files created by the application.
+            Dim sYear As String = DateTime.Now.Day.ToString()
+            Dim sMonth As String = DateTime.Now.Month.ToString()
+            Dim sDay As String = DateTime.Now.Year.ToString()
+            ' The file name is the day, month and year digits joined without padding or
+            ' separators. It is fixed at construction, so a long-lived instance keeps writing to
+            ' that day's file.
+            sErrorTime = sYear + sMonth + sDay
+        Catch ex As Exception
+            ' Any failure above is replaced by this generic exception, and the original is not
+            ' attached as the inner exception.
+            Throw New Exception("Error al Iniciailizar Logger")
+        End Try
+    End Sub 'New
+
+
+    ''' <summary>
+    ''' Escribe un mensaje de Error en el Log
+    ''' </summary>
+    Public Sub ErrorLog(ByVal sErrMsg As String)
+        ' logPath is joined with no separator, so it must end in one. Every call reopens the file
+        ' in append mode and creates it if missing.
+        Dim sw As StreamWriter = New StreamWriter(sPathName + sErrorTime + ".log", True)
+        sw.WriteLine(sLogFormat + sErrMsg)
+        sw.Flush()
+        sw.Close()
+    End Sub
+
+
+    ''' <summary>
+    ''' Escribe un mensaje de DEBUG en el Log
+    ''' </summary>
+    Public Sub debug(ByVal sErrMsg As String)
+        Dim sw As StreamWriter = New StreamWriter(sPathName + sErrorTime + ".log", True)
+        sw.WriteLine(sLogFormat + "[DEBUG] ==>" + sErrMsg)
+        sw.Flush()
+        sw.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Escribe un mensaje de Error en el Log
+    ''' </summary>
+    Public Sub errors(ByVal sErrMsg As String)
+        Dim sw As StreamWriter = New StreamWriter(sPathName + sErrorTime + ".log", True)
+        sw.WriteLine(sLogFormat + "[ERROR] ==>" + sErrMsg)
+        sw.Flush()
+        sw.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Escribe un mensaje de INFORMATIVO en el Log
+    ''' </summary>
+    Public Sub info(ByVal sErrMsg As String)
+        Dim sw As StreamWriter = New StreamWriter(sPathName + sErrorTime + ".log", True)
+        sw.WriteLine(sLogFormat + "[INFO] ==>" + sErrMsg)
+        sw.Flush()
+        sw.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Escribe un mensaje de ADVERTENCIA en el Log
+    ''' </summary>
+    Public Sub warn(ByVal sErrMsg As String)
+        Dim sw As StreamWriter = New StreamWriter(sPathName + sErrorTime + ".log", True)
+        sw.WriteLine(sLogFormat + "[WARN] ==>" + sErrMsg)
+        sw.Flush()
+        sw.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Escribe un mensaje Fatal en el Log
+    ''' </summary>
+    Public Sub fatal(ByVal sErrMsg As String)
+        Dim sw As StreamWriter = New StreamWriter(sPathName + sErrorTime + ".log", True)
+        sw.WriteLine(sLogFormat + "[FATAL] ==>" + sErrMsg)
+        sw.Flush()
+        sw.Close()
+    End Sub
+
+End Class
