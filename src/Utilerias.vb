@@ -299,6 +299,13 @@ Public Class Utilerias
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _StrenteroPor + "</td>"
             body = body + "</tr>"
         End If
+        If Not _Strpuesto.Equals("") Then
+            body = body + "<tr>"
+            body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Puesto:</td>"
+            body = body + "</tr>"
+            body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _Strpuesto + "</td>"
+            body = body + "</tr>"
+        End If
         If Not _Strsueldo.Equals("") Then
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Sueldo deseado:</td>"
