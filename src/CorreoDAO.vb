@@ -159,6 +159,10 @@ Public Class CorreoDAO
                     prmParameter1.Value = Comentarios
                     .Parameters.Add(prmParameter1)
 
+                    prmParameter1 = New SqlParameter("@acepta", System.Data.SqlDbType.VarChar, 2)
+                    prmParameter1.Value = acepta
+                    .Parameters.Add(prmParameter1)
+
                     'Apertura de conexin.
                     .Connection.Open()
 
