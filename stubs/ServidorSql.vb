@@ -4,11 +4,6 @@
 ' stored procedures with VarChar and Text parameters) and executes each call by appending one row,
 ' the parameters as the client sent them, to a table named after the procedure.
 ' Start: dotnet run --project stubs -- PORT USER PASSWORD
-Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text
-Imports System.Threading
 
 Public Class ServidorSql
     Implements IDisposable

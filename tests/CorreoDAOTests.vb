@@ -1,7 +1,3 @@
-Imports System.Configuration
-Imports System.Data.SqlClient
-Imports Xunit
-
 Public Class CorreoDAOTests
 
     Private Shared Function Inicia(ByVal password As String) As ServidorSql

@@ -1,13 +1,8 @@
-Imports System.IO
-Imports System.Net
-Imports netDumbster.smtp
-Imports Xunit
-
 Public Class CorreoTests
     Implements IDisposable
 
     ' .NET's SmtpClient reads no mailSettings, and Correo sets only the host, so the server is on port 25.
-    Private ReadOnly _servidor As SimpleSmtpServer = Configuration.Configure().WithAddress(IPAddress.Loopback).WithPort(25).Build()
+    Private ReadOnly _servidor As SimpleSmtpServer = netDumbster.smtp.Configuration.Configure().WithAddress(IPAddress.Loopback).WithPort(25).Build()
 
     Public Sub Dispose() Implements IDisposable.Dispose
         _servidor.Dispose()

@@ -1,7 +1,3 @@
-Imports System.Configuration
-Imports System.IO
-Imports Xunit
-
 Public Class LoggerTests
 
     Friend Shared Function ArchivoDelDia() As String

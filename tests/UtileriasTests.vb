@@ -1,5 +1,3 @@
-Imports Xunit
-
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
 Public Class UtileriasTests
