@@ -39,7 +39,12 @@ Module Program
         End Try
 
         Dim dao As New CorreoDAO()
-        dao.RegistraDatos(nombre, email, asunto, args(0), comentarios, "")
+        Try
+            dao.RegistraDatos(nombre, email, asunto, args(0), comentarios, "")
+        Catch ex As Exception
+            Console.WriteLine(ex.Message)
+            Return 1
+        End Try
         Console.WriteLine("Sent to " & correo.Destinatario & ", CC: " & String.Join(", ", correo.CC.ToArray()) & ", BCC: " & String.Join(", ", correo.CCO.ToArray()))
         Console.WriteLine("Subject: " & asunto)
         Console.WriteLine(correo.Mensaje)

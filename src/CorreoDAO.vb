@@ -5,7 +5,7 @@ Imports System.Data.SqlClient
 
 Public Class CorreoDAO
     ''' <summary>
-    ''' The logger is built with the DAO, so its lines carry the DAO's creation time and go to that
+    ''' The logger is built with the DAO; each line carries the time of its write and goes to that
     ''' day's file.
     ''' </summary>
     Dim log As New Logger("CorreoDAO")
@@ -16,8 +16,7 @@ Public Class CorreoDAO
     Private _strCnn As String = "server=" + ConfigurationManager.AppSettings("SERVERBD") + "; database=" + ConfigurationManager.AppSettings("NOMBREBD") + "; user id=" + ConfigurationManager.AppSettings("USR") + "; password=" + ConfigurationManager.AppSettings("PASS")
     Private _transaccion As SqlTransaction
     ''' <summary>
-    ''' Errors are caught and logged, never rethrown, so callers cannot tell a failed insert from a
-    ''' successful one.
+    ''' Errors are logged and rethrown, so callers can tell a failed insert from a successful one.
     ''' </summary>
     Public Sub RegistraComunidadMedica(ByVal Nombre As String, ByVal ApellidoP As String, ByVal ApellidoM As String, ByVal Especialidad As String, ByVal CedProf As String, ByVal CedEspc As String, ByVal CedSubEspc As String, ByVal TpoDomicilio As String, ByVal Domicilio As String, ByVal Colonia As String, ByVal CP As String, ByVal Ciudad As String, ByVal Estado As String, ByVal pais As String, ByVal telefono As String, ByVal fax As String, ByVal email As String, ByVal informacion As String)
 
@@ -33,7 +32,7 @@ Public Class CorreoDAO
                     Dim prmParameter1 As New SqlParameter("@Nombre", System.Data.SqlDbType.VarChar, 100)
                     ' A Nothing argument leaves Value unset, so the parameter is sent as default
                     ' instead of NULL. The procedure then uses its own default or fails, and the
-                    ' failure is only logged.
+                    ' failure is logged and rethrown.
                     prmParameter1.Value = Nombre
                     .Parameters.Add(prmParameter1)
 
@@ -120,11 +119,12 @@ Public Class CorreoDAO
                 ' The error line includes the email address, the exception message and the full
                 ' stack trace.
                 log.errors("Ocurrio un error al registrar los datos para el correo: """ + email + """, " + ex.Message + "==:==STACKTRACE==" + ex.StackTrace)
+                Throw
             End Try
         End Using
     End Sub
     ''' <summary>
-    ''' Same contract as RegistraComunidadMedica: failures are logged and never rethrown.
+    ''' Same contract as RegistraComunidadMedica: failures are logged and rethrown.
     ''' </summary>
     Public Sub RegistraDatos(ByVal Nombre As String, ByVal Email As String, ByVal Asunto As String, ByVal PaginaOrigen As String, ByVal Comentarios As String, ByVal acepta As String)
 
@@ -172,6 +172,7 @@ Public Class CorreoDAO
                 log.debug("<REGISTRADO CORRECTAMENTE!>")
             Catch ex As Exception
                 log.errors("Ocurrio un error al registrar los datos para el correo: """ + Email + """, " + ex.Message + "==:==STACKTRACE==" + ex.StackTrace)
+                Throw
             End Try
         End Using
     End Sub

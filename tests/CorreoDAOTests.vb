@@ -30,11 +30,11 @@ Public Class CorreoDAOTests
     End Sub
 
     <Fact>
-    Public Sub AFailedLoginIsLoggedAndNotThrown()
+    Public Sub AFailedLoginIsLoggedAndThrown()
         Using servidor As ServidorSql = Inicia("otra")
             Dim dao As New CorreoDAO()
-            dao.RegistraDatos("Ana", "rechazo.datos@example.com", "Dudas", "contacto.aspx", "Hola", "NO")
-            dao.RegistraComunidadMedica("Luis", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "rechazo.cm@example.com", "")
+            Assert.Throws(Of SqlException)(Sub() dao.RegistraDatos("Ana", "rechazo.datos@example.com", "Dudas", "contacto.aspx", "Hola", "NO"))
+            Assert.Throws(Of SqlException)(Sub() dao.RegistraComunidadMedica("Luis", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "rechazo.cm@example.com", ""))
             Assert.Empty(servidor.Tablas)
         End Using
         Dim texto As String = LoggerTests.ArchivoDelDia()
