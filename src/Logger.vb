@@ -5,9 +5,32 @@ Imports System.Configuration
 ''' Funciones Genericas para Escribir el LOG del Sistema de Archivos
 ''' </summary>
 Public Class Logger
-    Private sLogFormat As String
-    Private sErrorTime As String
+    Private sNameClass As String
     Private sPathName As String
+
+    ''' <summary>
+    ''' Date and time of the write and the class name, at the start of each line.
+    ''' </summary>
+    Private ReadOnly Property sLogFormat() As String
+        Get
+            Return DateTime.Now.ToShortDateString().ToString + " " + DateTime.Now.ToLongTimeString().ToString + " [" + sNameClass + "] "
+        End Get
+    End Property
+
+    ''' <summary>
+    ''' Name of the log file of the day of the write.
+    ''' </summary>
+    Private ReadOnly Property sErrorTime() As String
+        Get
+            ' this variable determines the naming of the log files created by the application.
+            Dim sYear As String = DateTime.Now.Day.ToString("00")
+            Dim sMonth As String = DateTime.Now.Month.ToString("00")
+            Dim sDay As String = DateTime.Now.Year.ToString()
+            ' The file name is the two-digit day, the two-digit month and the year, joined without
+            ' separators.
+            Return sYear + sMonth + sDay
+        End Get
+    End Property
 
     ''' <summary>
     '''  Metodo Constructor que inicializa el Formato de LOG,
@@ -16,17 +39,7 @@ Public Class Logger
     Public Sub New(ByVal strNameClass As String)
         Try
             sPathName = ConfigurationManager.AppSettings("logPath") 'VARIABLE DEL WEB.CONFIG
-            ' The timestamp is taken once, so every line written by this instance carries its
-            ' construction time, not the time of the write.
-            sLogFormat = DateTime.Now.ToShortDateString().ToString + " " + DateTime.Now.ToLongTimeString().ToString + " [" + strNameClass + "] "
-            ' this variable determines the naming of the log files created by the application.
-            Dim sYear As String = DateTime.Now.Day.ToString()
-            Dim sMonth As String = DateTime.Now.Month.ToString()
-            Dim sDay As String = DateTime.Now.Year.ToString()
-            ' The file name is the day, month and year digits joined without padding or
-            ' separators. It is fixed at construction, so a long-lived instance keeps writing to
-            ' that day's file.
-            sErrorTime = sYear + sMonth + sDay
+            sNameClass = strNameClass
         Catch ex As Exception
             ' Any failure above is replaced by this generic exception, and the original is not
             ' attached as the inner exception.

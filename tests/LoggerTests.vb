@@ -1,12 +1,14 @@
 Public Class LoggerTests
 
     Friend Shared Function ArchivoDelDia() As String
-        Return File.ReadAllText(ConfigurationManager.AppSettings("logPath") & Now.Day & Now.Month & Now.Year & ".log")
+        Return File.ReadAllText(ConfigurationManager.AppSettings("logPath") & Now.ToString("ddMMyyyy") & ".log")
     End Function
 
     <Fact>
-    Public Sub EachLevelWritesItsLineToTheDaysFile()
+    Public Sub EachLevelWritesItsLineWithTheWriteTimeToTheDaysFile()
         Dim log As New Logger("LoggerTests")
+        Threading.Thread.Sleep(1100)
+        Dim escritura As DateTime = Now
         log.debug("uno")
         log.info("dos")
         log.warn("tres")
@@ -15,7 +17,9 @@ Public Class LoggerTests
         log.ErrorLog("seis")
         Dim texto As String = ArchivoDelDia()
         For Each linea As String In {"[DEBUG] ==>uno", "[INFO] ==>dos", "[WARN] ==>tres", "[ERROR] ==>cuatro", "[FATAL] ==>cinco", "seis"}
-            Assert.Contains("[LoggerTests] " & linea & Environment.NewLine, texto)
+            Dim fin As Integer = texto.LastIndexOf(" [LoggerTests] " & linea & Environment.NewLine)
+            Dim inicio As Integer = texto.LastIndexOf(Environment.NewLine, fin) + Environment.NewLine.Length
+            Assert.True(DateTime.Parse(texto.Substring(inicio, fin - inicio)) > escritura.AddSeconds(-1))
         Next
     End Sub
 
