@@ -286,6 +286,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Comentarios:</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + strComentarios + "</td>"
             body = body + "</tr>"
         End If
@@ -296,6 +297,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Como se entero del empleo: :</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _StrenteroPor + "</td>"
             body = body + "</tr>"
         End If
@@ -303,6 +305,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Puesto:</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _Strpuesto + "</td>"
             body = body + "</tr>"
         End If
@@ -310,6 +313,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Sueldo deseado:</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _Strsueldo + "</td>"
             body = body + "</tr>"
         End If
@@ -317,6 +321,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">¿Cuenta con disponibilidad de tiempo para rolar turnos?</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _StrTiempo_Dispone + "</td>"
             body = body + "</tr>"
         End If
@@ -324,6 +329,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">¿Por qué? </td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _StrrolarTurnosRazon + "</td>"
             body = body + "</tr>"
         End If
@@ -331,6 +337,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Edo. Civil:</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _StredoCivil + "</td>"
             body = body + "</tr>"
         End If
@@ -338,6 +345,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Fecha de Nacimiento:</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _StrfechaNacimiento + "</td>"
             body = body + "</tr>"
         End If
@@ -345,6 +353,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">¿Con anterioridad ha solicitado empleo en Análisis Clínicos del Dr. Alrator ?  :</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _StrSolicitoAntes + "</td>"
             body = body + "</tr>"
         End If
@@ -352,6 +361,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">¿Tiene conocidos, Amigos ó Familiares en la empresa?  :</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _StrAmigosFamiliares + "</td>"
             body = body + "</tr>"
         End If
@@ -359,6 +369,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Curriculum:  :</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _Strfile_nombre + "</td>"
             body = body + "</tr>"
         End If
@@ -368,6 +379,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Deseo recibir boletines electrónicos con información relacionada :</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + _Str_Acepta + "</td>"
             body = body + "</tr>"
         End If
@@ -407,6 +419,7 @@ Public Class Utilerias
             body = body + "<tr>"
             body = body + "<td style=""" + StrEncabezado + """ colspan=""2"">Articulo Recomendado</td>"
             body = body + "</tr>"
+            body = body + "<tr>"
             body = body + "<td style=""" + StrContenido + """ colspan=""2"">" + strGrado + "</td>"
             body = body + "</tr>"
         End If

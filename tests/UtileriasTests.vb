@@ -36,7 +36,7 @@ Public Class UtileriasTests
         Dim body As String = Utilerias.GeneraMensaje("<b>Ana</b>", "ana@example.com", "Hola & adios")
         Assert.Equal("<table><tr><td style=""font-weight:bold"">Nombre:</td><td style=""color:#333"">&lt;b&gt;Ana&lt;/b&gt;</td></tr>" &
                      "<tr><td style=""font-weight:bold"">Email:</td><td style=""color:#333"">ana@example.com</td></tr>" &
-                     "<tr><td style=""font-weight:bold"" colspan=""2"">Comentarios:</td></tr><td style=""color:#333"" colspan=""2"">Hola &amp; adios</td></tr></table>", body)
+                     "<tr><td style=""font-weight:bold"" colspan=""2"">Comentarios:</td></tr><tr><td style=""color:#333"" colspan=""2"">Hola &amp; adios</td></tr></table>", body)
         Assert.DoesNotContain("Comentarios:", Utilerias.GeneraMensaje("Ana", "ana@example.com", ""))
     End Sub
 
@@ -47,7 +47,7 @@ Public Class UtileriasTests
         Assert.Contains(">Pais:</td><td style=""color:#333""> Chile</td>", body)
         Assert.Contains(">Región:</td><td style=""color:#333""> Valparaiso</td>", body)
         Assert.Contains(">Telefono:</td><td style=""color:#333"">555</td>", body)
-        Assert.Contains(">Como se entero del empleo: :</td></tr><td style=""color:#333"" colspan=""2"">Periodico</td></tr><tr><td style=""font-weight:bold"" colspan=""2"">Puesto:</td></tr><td style=""color:#333"" colspan=""2"">Quimico</td>", body)
+        Assert.Contains(">Como se entero del empleo: :</td></tr><tr><td style=""color:#333"" colspan=""2"">Periodico</td></tr><tr><td style=""font-weight:bold"" colspan=""2"">Puesto:</td></tr><tr><td style=""color:#333"" colspan=""2"">Quimico</td>", body)
         Assert.Contains("boletines", body)
         Assert.DoesNotContain("Edad:", body)
 
@@ -63,7 +63,7 @@ Public Class UtileriasTests
         Assert.Equal("<table><tr><td style=""font-weight:bold"" colspan=""2"">Comentario de Ana &amp; Luis:</td></tr>" &
                      "<tr><td style=""color:#333"" colspan=""2"">Lean esto</td></tr>" &
                      "<tr><td style=""color:#333"" colspan=""2"">&nbsp;</td></tr>" &
-                     "<tr><td style=""font-weight:bold"" colspan=""2"">Articulo Recomendado</td></tr><td style=""color:#333"" colspan=""2"">nota.aspx?id=1</td></tr></table>",
+                     "<tr><td style=""font-weight:bold"" colspan=""2"">Articulo Recomendado</td></tr><tr><td style=""color:#333"" colspan=""2"">nota.aspx?id=1</td></tr></table>",
                      Utilerias.GeneraMensajeRecomiendaNota("Ana & Luis", "Lean esto", "nota.aspx?id=1"))
         Assert.DoesNotContain("Articulo Recomendado", Utilerias.GeneraMensajeRecomiendaNota("Ana", "Lean esto", ""))
     End Sub
