@@ -143,7 +143,7 @@ Public Class Correo
         _emisor.IsBodyHtml = bodyHTML
         _emisor.Priority = MailPriority.Normal
 
-        Dim _emailSmtp As SmtpClient
+        Dim _emailSmtp As SmtpClient = Nothing
         Try
             ' A parameterless SmtpClient reads port and defaults from mailSettings configuration;
             ' only the host is overridden below.
@@ -165,6 +165,10 @@ Public Class Correo
             ' exception is not attached, so its type and stack are lost. GetBaseException reports
             ' the innermost cause.
             Throw New Exception("ERROR EN EL ENVIO :" & vbCrLf & ex.Message & vbCrLf & "CAUSA: " & ex.GetBaseException.Message)
+        Finally
+            ' Disposing the message closes its attachments' files.
+            _emisor.Dispose()
+            If Not _emailSmtp Is Nothing Then _emailSmtp.Dispose()
         End Try
     End Sub
 
