@@ -32,62 +32,62 @@ Public Class Utilerias
         ' The codes are not contiguous and the branch order carries no meaning, because each code
         ' matches at most one branch. A new site needs a branch here, in GetAllCC and in
         ' GetAllCCo.
-        If (intSitio = 300) Then  'convenciones
+        If (intSitio = Enumeraciones.Sitio.convenciones) Then  'convenciones
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_convenciones")
 
-        ElseIf (intSitio = 200) Then  'LaboratoriosBEST
+        ElseIf (intSitio = Enumeraciones.Sitio.laboratoriosbest) Then  'LaboratoriosBEST
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_laboratoriosbest")
 
-        ElseIf (intSitio = 1) Then 'simiinforma
+        ElseIf (intSitio = Enumeraciones.Sitio.AlratorInforma) Then 'simiinforma
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_SIMIINFORMA")
 
-        ElseIf (intSitio = 3) Then  'ANALISISCLINICOS 
+        ElseIf (intSitio = Enumeraciones.Sitio.AnalisisClinicos) Then  'ANALISISCLINICOS 
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_ANALISISCLINICOS")
 
-        ElseIf (intSitio = 2) Then  'Niños Eugenia
+        ElseIf (intSitio = Enumeraciones.Sitio.NiñosEugenia) Then  'Niños Eugenia
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_NINOSEUGENIA")
-        ElseIf (intSitio = 4) Then  'Dr. Alrator
+        ElseIf (intSitio = Enumeraciones.Sitio.DrAlrator) Then  'Dr. Alrator
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_DRSIMI")
 
-        ElseIf (intSitio = 6) Then  'ANALISISCLINICOS BTPRIMI
+        ElseIf (intSitio = Enumeraciones.Sitio.AnalisisClinicosBolsaDeTrabajo) Then  'ANALISISCLINICOS BTPRIMI
             destinatarioconfigurado = ConfigurationManager.AppSettings("BT_DESTINATARIO_ANALISISCLINICOS")
-        ElseIf (intSitio = 7) Then  'Farmacias Similares
+        ElseIf (intSitio = Enumeraciones.Sitio.FarmaciasDeSimilares) Then  'Farmacias Similares
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FARMACIASDESIMILARES")
-        ElseIf (intSitio = 8) Then  'Fundacion Dr. Alrator
+        ElseIf (intSitio = Enumeraciones.Sitio.FundacionDrAlrator) Then  'Fundacion Dr. Alrator
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FUNDACIONDRSIMI")
-        ElseIf (intSitio = 9) Then  'SIMICONDON
+        ElseIf (intSitio = Enumeraciones.Sitio.SIMICONDON) Then  'SIMICONDON
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_SIMICONDON")
-        ElseIf (intSitio = 33) Then  'ANALISISCLINICOS convenios
+        ElseIf (intSitio = Enumeraciones.Sitio.CONVENIOS_AC) Then  'ANALISISCLINICOS convenios
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_ANALISISCLINICOS_CONVENIOS")
-        ElseIf (intSitio = 31) Then  'ANALISISCLINICOS quejas y sugerencias
+        ElseIf (intSitio = Enumeraciones.Sitio.QUEJAS_AC) Then  'ANALISISCLINICOS quejas y sugerencias
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_ANALISISCLINICOS_QUEJAS")
-        ElseIf (intSitio = 35) Then  'ANALISISCLINICOS Denuncias
+        ElseIf (intSitio = Enumeraciones.Sitio.DENUNCIAS_AC) Then  'ANALISISCLINICOS Denuncias
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_ANALISISCLINICOS_DENUNCIAS")
-        ElseIf (intSitio = 10) Then  'POR UN PAIS MEJOR
+        ElseIf (intSitio = Enumeraciones.Sitio.WELVORIO) Then  'POR UN PAIS MEJOR
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_PORUNPAISMEJOR")
-        ElseIf (intSitio = 70) Then  'FARMACIAS SIMILARES FRANQUICIAS
+        ElseIf (intSitio = Enumeraciones.Sitio.farmacias_franquicias) Then  'FARMACIAS SIMILARES FRANQUICIAS
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FARM_FRANQUICIAS")
-        ElseIf (intSitio = 71) Then  'FARMACIAS SIMILARES PROD PROVEEDORES
+        ElseIf (intSitio = Enumeraciones.Sitio.farmacias_ProdProveedores) Then  'FARMACIAS SIMILARES PROD PROVEEDORES
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FARM_PROD_PROVEEDORES")
-        ElseIf (intSitio = 72) Then  'FARMACIAS SIMILARES PROD FARMACIAS
+        ElseIf (intSitio = Enumeraciones.Sitio.farmacias_ProdFarmacias) Then  'FARMACIAS SIMILARES PROD FARMACIAS
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FARM_PROD_FARMACIAS")
-        ElseIf (intSitio = 73) Then  'FARMACIAS SIMILARES Quejas
+        ElseIf (intSitio = Enumeraciones.Sitio.farmacias_quejas) Then  'FARMACIAS SIMILARES Quejas
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FARM_QUEJAS")
-        ElseIf (intSitio = 74) Then  'FARMACIAS SIMILARES Sugerencias
+        ElseIf (intSitio = Enumeraciones.Sitio.farmacias_sugerencias) Then  'FARMACIAS SIMILARES Sugerencias
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FARM_SUGERENCIAS")
-        ElseIf (intSitio = 75) Then  'FARMACIAS SIMILARES Otros
+        ElseIf (intSitio = Enumeraciones.Sitio.farmacias_otros) Then  'FARMACIAS SIMILARES Otros
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FARM_OTROS")
-        ElseIf (intSitio = 11) Then  'FUNDACION BEST
+        ElseIf (intSitio = Enumeraciones.Sitio.FUNDACIONBEST) Then  'FUNDACION BEST
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_FUNDACIONBEST")
-        ElseIf (intSitio = 101) Then  'CHILE FARMACIAS
+        ElseIf (intSitio = Enumeraciones.Sitio.CHILE_FARMACIAS) Then  'CHILE FARMACIAS
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_CHILE_FARMACIAS")
-        ElseIf (intSitio = 105) Then  'Mundo de niños de america
+        ElseIf (intSitio = Enumeraciones.Sitio.MNA) Then  'Mundo de niños de america
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_MNA")
-        ElseIf (intSitio = 600) Then  'Guatemala
+        ElseIf (intSitio = Enumeraciones.Sitio.farmaciasGuatemala) Then  'Guatemala
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_GUATEMALA")
-        ElseIf (intSitio = 400) Then  'CARRERA MEDICA
+        ElseIf (intSitio = Enumeraciones.Sitio.simicarreras) Then  'CARRERA MEDICA
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_CARRERA")
-        ElseIf (intSitio = 500) Then  'DOMINIO SSDRSIMI
+        ElseIf (intSitio = Enumeraciones.Sitio.ssdrsimi) Then  'DOMINIO SSDRSIMI
             destinatarioconfigurado = ConfigurationManager.AppSettings("DESTINATARIO_SSDRSIMI")
         End If
         ' String concatenation treats a Nothing recipient as empty, so these log calls still work
@@ -443,7 +443,7 @@ Public Class Utilerias
         ' The site test sits inside the loop and is repeated for every key. Choosing the prefix
         ' once before the loop gives the same result.
         For Each appKey As String In System.Configuration.ConfigurationManager.AppSettings
-            If (intSitio = 300) Then
+            If (intSitio = Enumeraciones.Sitio.convenciones) Then
                 ' A "CC_" prefix never matches a "CCO_" key, because the third character differs.
                 ' This keeps the CC and CCO lists apart even though both come from the same
                 ' settings.
@@ -452,19 +452,19 @@ Public Class Utilerias
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 200) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.laboratoriosbest) Then
                 If appKey.StartsWith("CC_laboratoriosbest_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 1) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.AlratorInforma) Then
                 If appKey.StartsWith("CC_SIMIINFORMA_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 3) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.AnalisisClinicos) Then
                 ' The trailing underscore keeps this prefix from matching the
                 ' CC_ANALISISCLINICOSQ_, CC_ANALISISCLINICOSC_ and CC_ANALISISCLINICOSD_ keys used
                 ' by codes 33, 31 and 35. Without it, those copies would go to site 3 as well.
@@ -473,19 +473,19 @@ Public Class Utilerias
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 2) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.NiñosEugenia) Then
                 If appKey.StartsWith("CC_NINOSEUGENIA_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 4) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.DrAlrator) Then
                 If appKey.StartsWith("CC_DRSIMI_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 6) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.AnalisisClinicosBolsaDeTrabajo) Then
                 ' Site 6 uses a BT_ prefix, which no "CC_" prefix matches, so its keys never reach
                 ' another site's list.
                 If appKey.StartsWith("BT_CC_ANALISISCLINICOS_") Then
@@ -493,91 +493,91 @@ Public Class Utilerias
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 7) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.FarmaciasDeSimilares) Then
                 If appKey.StartsWith("CC_FARMACIASDESIMILARES_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 70) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.farmacias_franquicias) Then
                 If appKey.StartsWith("CC_FARM_FRANQUICIAS_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 71) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.farmacias_ProdProveedores) Then
                 If appKey.StartsWith("CC_FARM_PROD_PROVEEDORES_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 72) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.farmacias_ProdFarmacias) Then
                 If appKey.StartsWith("CC_FARM_PROD_FARMACIAS_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 73) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.farmacias_quejas) Then
                 If appKey.StartsWith("CC_FARM_QUEJAS_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 74) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.farmacias_sugerencias) Then
                 If appKey.StartsWith("CC_FARM_SUGERENCIAS_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 75) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.farmacias_otros) Then
                 If appKey.StartsWith("CC_FARM_OTROS_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 8) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.FundacionDrAlrator) Then
                 If appKey.StartsWith("CC_FUNDACIONDRSIMI_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 9) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.SIMICONDON) Then
                 If appKey.StartsWith("CC_SIMICONDON_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 33) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.CONVENIOS_AC) Then
                 If appKey.StartsWith("CC_ANALISISCLINICOSQ_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 31) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.QUEJAS_AC) Then
                 If appKey.StartsWith("CC_ANALISISCLINICOSC_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 35) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.DENUNCIAS_AC) Then
                 If appKey.StartsWith("CC_ANALISISCLINICOSD_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 10) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.WELVORIO) Then
                 If appKey.StartsWith("CC_PORUNPAISMEJOR_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 11) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.FUNDACIONBEST) Then
                 If appKey.StartsWith("CC_FUNDACIONBEST_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 101) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.CHILE_FARMACIAS) Then
                 ' This prefix and the ones for codes 105, 600, 400 and 500 below have no trailing
                 ' underscore. Any key starting with these letters matches, for example both
                 ' CC_CHILE_FARMACIAS1 and CC_CHILE_FARMACIAS_2.
@@ -586,25 +586,25 @@ Public Class Utilerias
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 105) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.MNA) Then
                 If appKey.StartsWith("CC_MNA") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 600) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.farmaciasGuatemala) Then
                 If appKey.StartsWith("CC_GUATEMALA") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 400) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.simicarreras) Then
                 If appKey.StartsWith("CC_CARRERA") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 500) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.ssdrsimi) Then
                 If appKey.StartsWith("CC_SSDRSIMI") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cc.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
@@ -627,25 +627,25 @@ Public Class Utilerias
         cco = New ArrayList
         oLogger.debug("SITIO CCOs: " + CStr(intSitio))
         For Each appKey As String In System.Configuration.ConfigurationManager.AppSettings
-            If (intSitio = 300) Then
+            If (intSitio = Enumeraciones.Sitio.convenciones) Then
                 If appKey.StartsWith("CCO_convenciones_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 200) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.laboratoriosbest) Then
                 If appKey.StartsWith("CCO_laboratoriosbest_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 1) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.AlratorInforma) Then
                 If appKey.StartsWith("CCO_SIMIINFORMA_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 3) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.AnalisisClinicos) Then
                 ' The trailing underscore keeps this prefix from matching the
                 ' CCO_ANALISISCLINICOSC_, CCO_ANALISISCLINICOSD_ and CCO_ANALISISCLINICOSQ keys of
                 ' codes 31, 35 and 33.
@@ -654,55 +654,55 @@ Public Class Utilerias
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 2) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.NiñosEugenia) Then
                 If appKey.StartsWith("CCO_NINOSEUGENIA_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 4) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.DrAlrator) Then
                 If appKey.StartsWith("CCO_DRSIMI_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 6) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.AnalisisClinicosBolsaDeTrabajo) Then
                 If appKey.StartsWith("BT_CCO_ANALISISCLINICOS_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 7) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.FarmaciasDeSimilares) Then
                 If appKey.StartsWith("CCO_FARMACIASDESIMILARES_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 8) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.FundacionDrAlrator) Then
                 If appKey.StartsWith("CCO_FUNDACIONDRSIMI_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 9) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.SIMICONDON) Then
                 If appKey.StartsWith("CCO_SIMICONDON_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 31) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.QUEJAS_AC) Then
                 If appKey.StartsWith("CCO_ANALISISCLINICOSC_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 35) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.DENUNCIAS_AC) Then
                 If appKey.StartsWith("CCO_ANALISISCLINICOSD_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 33) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.CONVENIOS_AC) Then
                 ' This prefix has no trailing underscore, so it matches every key that starts with
                 ' CCO_ANALISISCLINICOSQ, whether or not an underscore follows the Q.
                 If appKey.StartsWith("CCO_ANALISISCLINICOSQ") Then
@@ -710,43 +710,43 @@ Public Class Utilerias
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 10) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.WELVORIO) Then
                 If appKey.StartsWith("CCO_PORUNPAISMEJOR_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 11) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.FUNDACIONBEST) Then
                 If appKey.StartsWith("CCO_FUNDACIONBEST_") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 101) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.CHILE_FARMACIAS) Then
                 If appKey.StartsWith("CCO_CHILE_FARMACIAS") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 105) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.MNA) Then
                 If appKey.StartsWith("CCO_MNA") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 600) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.farmaciasGuatemala) Then
                 If appKey.StartsWith("CCO_GUATEMALA") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 400) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.simicarreras) Then
                 If appKey.StartsWith("CCO_CARRERA") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
                     End If
                 End If
-            ElseIf (intSitio = 500) Then
+            ElseIf (intSitio = Enumeraciones.Sitio.ssdrsimi) Then
                 If appKey.StartsWith("CCO_SSDRSIMI") Then
                     If Not System.Configuration.ConfigurationManager.AppSettings(appKey).Equals("") Then
                         cco.Add(System.Configuration.ConfigurationManager.AppSettings(appKey).ToString())
