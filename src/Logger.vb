@@ -13,7 +13,7 @@ Public Class Logger
     ''' </summary>
     Private ReadOnly Property sLogFormat() As String
         Get
-            Return DateTime.Now.ToShortDateString().ToString + " " + DateTime.Now.ToLongTimeString().ToString + " [" + sNameClass + "] "
+            Return DateTime.Now.ToShortDateString() + " " + DateTime.Now.ToLongTimeString() + " [" + sNameClass + "] "
         End Get
     End Property
 
@@ -23,12 +23,12 @@ Public Class Logger
     Private ReadOnly Property sErrorTime() As String
         Get
             ' this variable determines the naming of the log files created by the application.
-            Dim sYear As String = DateTime.Now.Day.ToString("00")
+            Dim sDay As String = DateTime.Now.Day.ToString("00")
             Dim sMonth As String = DateTime.Now.Month.ToString("00")
-            Dim sDay As String = DateTime.Now.Year.ToString()
+            Dim sYear As String = DateTime.Now.Year.ToString()
             ' The file name is the two-digit day, the two-digit month and the year, joined without
             ' separators.
-            Return sYear + sMonth + sDay
+            Return sDay + sMonth + sYear
         End Get
     End Property
 
