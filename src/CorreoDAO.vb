@@ -28,7 +28,7 @@ Public Class CorreoDAO
                 With cmd
                     .CommandType = CommandType.StoredProcedure
 
-                    'Parametrso de entrada.
+                    'Parametros de entrada.
                     Dim prmParameter1 As New SqlParameter("@Nombre", System.Data.SqlDbType.VarChar, 100)
                     ' A Nothing argument leaves Value unset, so the parameter is sent as default
                     ' instead of NULL. The procedure then uses its own default or fails, and the
@@ -107,10 +107,10 @@ Public Class CorreoDAO
                     prmParameter1.Value = informacion
                     .Parameters.Add(prmParameter1)
 
-                    'Apertura de conexin.
+                    'Apertura de conexión.
                     .Connection.Open()
 
-                    'Instruccin de insercin.
+                    'Instrucción de inserción.
                     .ExecuteNonQuery()
                 End With
                 ' Reached only after ExecuteNonQuery returns without throwing.
@@ -135,7 +135,7 @@ Public Class CorreoDAO
                 With cmd
                     .CommandType = CommandType.StoredProcedure
 
-                    'Parametrso de entrada.
+                    'Parametros de entrada.
                     Dim prmParameter1 As New SqlParameter("@Nombre", System.Data.SqlDbType.VarChar, 100)
                     prmParameter1.Value = Nombre
                     .Parameters.Add(prmParameter1)
@@ -163,10 +163,10 @@ Public Class CorreoDAO
                     prmParameter1.Value = acepta
                     .Parameters.Add(prmParameter1)
 
-                    'Apertura de conexin.
+                    'Apertura de conexión.
                     .Connection.Open()
 
-                    'Instruccin de insercin.
+                    'Instrucción de inserción.
                     .ExecuteNonQuery()
                 End With
                 log.debug("<REGISTRADO CORRECTAMENTE!>")

@@ -4,7 +4,7 @@ Imports System.Web
 Imports System.Web.Mail
 
 Public Class Utilerias
-    'Requerimiento 3 metodo para quitar SQL Injection
+    'Metodo para quitar SQL Injection
     Public Shared Function QuitaSQLInjection(ByVal parametro As String) As String
         ' A Nothing argument makes Replace throw. The exception is swallowed and Nothing is
         ' returned. Any other failure also returns the value as far as it had been processed.
